@@ -226,7 +226,7 @@ Public Class AddinModule
         End Get
     End Property
 
-    Private Sub bgwInitLICChecker_DoWork(sender As Object, e As ComponentModel.DoWorkEventArgs) _
+    Private Sub bgwInitLICChecker_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) _
         Handles bgwInitLICChecker.DoWork
         modLicense.InitLICChecker()
 

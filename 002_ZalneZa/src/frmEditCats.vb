@@ -169,7 +169,7 @@ Public Class frmEditCats
 		Dim eKey As rdoCategoryShortcutKey = gobjRDO.Categories.Item(strKey).ShortcutKey
 		' On application version 12 the category is removed and added again with the new colour
 		' and its old shortcut; the reference taken before Remove is used only for logging.
-		If GetApplicationVersion() = 12 Then
+		If GetOutlookVersion() = 12 Then
 			Dim NewRDOCateg As RDOCategory = gobjRDO.Categories(strKey)
 			gobjRDO.Categories.Remove(strKey)
 			DoEvents()
@@ -217,7 +217,7 @@ Public Class frmEditCats
 		li.SubItems(1).Text = strShort
 		' On version 12 the category is removed and added again with its old colour and the new
 		' shortcut.
-		If GetApplicationVersion() = 12 Then
+		If GetOutlookVersion() = 12 Then
 			Dim NewRDOCateg As RDOCategory = gobjRDO.Categories(strKey)
 			gobjRDO.Categories.Remove(strKey)
 			DoEvents()

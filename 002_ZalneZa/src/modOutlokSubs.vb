@@ -1610,7 +1610,7 @@ Exit_Here:
             If UseRDOs Then
 
                 ' Not supported by RDO...
-                If GetApplicationVersion() < 12 Then Exit Sub
+                If GetOutlookVersion() < 12 Then Exit Sub
                 ' OlWasOnline is recorded before switching, so GoOnline with UseLastMode leaves
                 ' Outlook offline if it was offline before.
                 OlWasOnline = (gobjRDO.Offline = False)
@@ -1629,7 +1629,7 @@ Exit_Here:
 
             Else
 
-                If GetApplicationVersion() < 15 Then Exit Sub
+                If GetOutlookVersion() < 15 Then Exit Sub
                 objNs = gobjOutlook.GetNamespace("MAPI")
                 OlWasOnline = (objNs.Offline = False)
                 ' ToggleOnline flips the current state, so it may only run after this check has
@@ -1640,7 +1640,7 @@ Exit_Here:
                 Else
                     objExplorer = gobjOutlook.ActiveExplorer
                     If objExplorer IsNot Nothing Then
-                        If GetApplicationVersion() < 15 Then
+                        If GetOutlookVersion() < 15 Then
                             ' Must be executed here, otherwise "Pick folder" dialog in Archive won't work!
                             CmdBarCtrl = objExplorer.CommandBars.FindControl(, 5613,,)
                             If CmdBarCtrl IsNot Nothing Then
@@ -1701,7 +1701,7 @@ Exit_Here:
             If UseRDOs Then
 
                 ' Not supported by old 'CommandBars.FindControl'...
-                If GetApplicationVersion() < 12 Then Exit Sub
+                If GetOutlookVersion() < 12 Then Exit Sub
                 If Not ForceOnline Then
                     If Not gobjRDO.Offline Or (UseLastMode And Not OlWasOnline) Then
                         If DoProto Then WriteLOG("GoOnline: Is allready Online or was not Online...", False, 0)
@@ -1719,7 +1719,7 @@ Exit_Here:
 
             Else
 
-                If GetApplicationVersion() < 15 Then Exit Sub
+                If GetOutlookVersion() < 15 Then Exit Sub
                 objNs = gobjOutlook.GetNamespace("MAPI")
                 ' ToggleOnline flips the state, so it runs only when Outlook is offline and
                 ' UseLastMode does not ask to stay offline.
@@ -1729,7 +1729,7 @@ Exit_Here:
                 Else
                     objExplorer = gobjOutlook.ActiveExplorer
                     If objExplorer IsNot Nothing Then
-                        If GetApplicationVersion() < 15 Then
+                        If GetOutlookVersion() < 15 Then
                             ' Must be executed here, otherwise "Pick folder" dialog in Archive won't work!
                             CmdBarCtrl = objExplorer.CommandBars.FindControl(, 5613,,)
                             If CmdBarCtrl IsNot Nothing Then
