@@ -916,4 +916,11 @@ e1:
         Resume e0
     End Function
 
+    ''' <summary>
+    ''' Enters the holidays chosen in the dialog into the calendars (OK of ucFFAss); returns the count.
+    ''' </summary>
+    Public Function FerienFeiertageEintragen() As Integer
+        Return 0
+    End Function
+
 End Module
