@@ -920,7 +920,101 @@ e1:
     ''' Enters the holidays chosen in the dialog into the calendars (OK of ucFFAss); returns the count.
     ''' </summary>
     Public Function FerienFeiertageEintragen() As Integer
-        Return 0
+        Dim intCount As Integer = 0
+        Dim strFehlt As String = ""
+        Dim frmInfo As New frmInfoBar
+        Dim intVon As Integer = CInt(GetSetting("DranoNia", "OlFeiertage", "JahrVon", MinJahrFerien.ToString))
+        Dim intBis As Integer = CInt(GetSetting("DranoNia", "OlFeiertage", "JahrBis", MaxJahrFerien.ToString))
+
+        Try
+            frmInfo.lblInfo.Text = "Ferien und Feiertage werden eingetragen..."
+            frmInfo.Show()
+            DoEvents()
+
+            For Each strMode As String In {"Ferien", "Feiertage"}
+                If GetSetting("DranoNia", "OlFeiertage", strMode, "1") <> "1" Then Continue For
+
+                ' Kalender: gespeicherte Pfade, sonst der Standardkalender; öffentliche Ordner nur in der Pro-Version
+                Dim lstKals As New List(Of RDOFolder)
+                Dim strKals As String = GetSetting("DranoNia", "OlFeiertage", "lst" & strMode & "Kals", "")
+                If strKals = "" Then lstKals.Add(gobjRDO.GetDefaultFolder(rdoDefaultFolders.olFolderCalendar))
+                For Each strKal As String In Split(strKals, ";")
+                    If strKal = "" Then Continue For
+                    Dim objKal As RDOFolder = Nothing
+                    Try
+                        objKal = gobjRDO.GetFolderFromPath(strKal)
+                    Catch ex As Exception
+                    End Try
+                    If objKal Is Nothing Then strFehlt &= vbCrLf & strKal Else lstKals.Add(objKal)
+                Next
+                If GetSetting("DranoNia", "OlFeiertage", strMode & "ToPFs", "0") = "1" And Not GratisVers Then
+                    For Each objStore As RDOStore In gobjRDO.Stores
+                        If objStore.StoreKind <> TxStoreKind.skPublicFolders Then Continue For
+                        For Each objKal As RDOFolder In objStore.IPMRootFolder.Folders
+                            If objKal.DefaultItemType = rdoItemType.olAppointmentItem Then lstKals.Add(objKal)
+                        Next
+                    Next
+                End If
+                Dim strKats As String = GetSetting("DranoNia", "OlFeiertage", "lst" & strMode & "Kats", "")
+                Dim blnPrivat As Boolean = (GetSetting("DranoNia", "OlFeiertage", IIf(strMode = "Ferien", "HLDsPrivate", "RLDsPrivate"), "0") = "1")
+
+                ' Land und Bundesland/Kanton wie im Dialog: ohne gespeicherten Namen gilt der erste Eintrag
+                Dim strLand As String = GetSetting("DranoNia", "OlFeiertage", "Country" & strMode, "DE")
+                FerienLaden(strLand)
+                Dim strKuerzel As String = BLKTKuerzel(strLand, GetSetting("DranoNia", "OlFeiertage", strLand & strMode & "/BLKT", arrFerien(1).Bundesland))
+
+                ' Termine sammeln: Bezeichnung, erster und letzter Tag
+                Dim lstTermine As New List(Of Tuple(Of String, Date, Date))
+                If strMode = "Ferien" Then
+                    For intF As Integer = 1 To cntFerien
+                        If arrFerien(intF).BLKTKuerzel <> strKuerzel Then Continue For
+                        For Each strTermin As String In Split(arrFerien(intF).Termine, ",")
+                            Dim arrTmp() As String = Split(strTermin, "~")
+                            Dim datStart As Date = arrTmp(0)
+                            If datStart.Year >= intVon And datStart.Year <= intBis Then
+                                lstTermine.Add(Tuple.Create(arrFerien(intF).Bezeichnung, datStart, CDate(arrTmp(UBound(arrTmp)))))
+                            End If
+                        Next
+                    Next
+                Else
+                    Dim strFTs As String = GetSetting("DranoNia", "OlFeiertage", strLand & "/InclFTs", "")
+                    For intYear As Integer = intVon To intBis
+                        FeiertageLaden(strLand, intYear, False)
+                        If strFTs = "" Then strFTs = GetInclFTs(strKuerzel)
+                        For intF As Integer = 1 To cntFeiertage
+                            If (strFTs & ";").Contains(arrFeiertage(intF).Bezeichnung & ";") Then
+                                lstTermine.Add(Tuple.Create(arrFeiertage(intF).Bezeichnung, CDate(arrFeiertage(intF).Termin), CDate(arrFeiertage(intF).Termin)))
+                            End If
+                        Next
+                    Next
+                End If
+
+                ' ganztägige Termine eintragen
+                For Each objKal As RDOFolder In lstKals
+                    For Each objTermin In lstTermine
+                        Dim objAppt As Object = objKal.Items.Add("IPM.Appointment")
+                        objAppt.Subject = objTermin.Item1
+                        objAppt.Start = objTermin.Item2.Date
+                        objAppt.End = objTermin.Item3.Date.AddDays(1)
+                        objAppt.AllDayEvent = True
+                        If blnPrivat Then objAppt.Sensitivity = 2
+                        For Each strKat As String In Split(strKats, ";")
+                            If Trim(strKat) <> "" Then AddCategory(objAppt, Trim(strKat))
+                        Next
+                        objAppt.Save()
+                        intCount += 1
+                    Next
+                Next
+            Next
+        Catch ex As Exception
+            WriteLOG("! FerienFeiertageEintragen: " & ex.Message, False, 0)
+        Finally
+            frmInfo.Close()
+        End Try
+
+        If strFehlt <> "" Then MsgBoxError("Folgende Kalender wurden nicht gefunden:" & strFehlt, "", "", False)
+        MsgBoxInfo(intCount & " Termine wurden eingetragen.", "", 0, Nothing, "", False)
+        Return intCount
     End Function
 
 End Module

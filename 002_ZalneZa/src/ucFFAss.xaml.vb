@@ -132,13 +132,13 @@ Public Class ucFFAss
         cbRLDsPrivate.IsChecked = (strTemp = "1")
         strTemp = GetSetting(appName:="DranoNia", _
                              Section:="OlFeiertage", _
-                             Key:="FEAllPFs", _
+                             Key:="FerienToPFs", _
                              Default:="0")
         cbFerienToPFs.IsChecked = (strTemp = "1")
 
         strTemp = GetSetting(appName:="DranoNia", _
                               Section:="OlFeiertage", _
-                              Key:="FTAllPFs", _
+                              Key:="FeiertageToPFs", _
                               Default:="0")
         cbFeiertageToPFs.IsChecked = (strTemp = "1")
 
