@@ -2,7 +2,7 @@
 # Builds everything and runs the tests under Mono and Xvfb; prints "N passed, N failed".
 set -eu
 cd "$(dirname "$0")"
-dotnet build 002_ZalneZa/ZalneZaTests/ZalneZaTests.vbproj -nologo -v q
+dotnet build 002_ZalneZa/ZalneZaTests/ZalneZaTests.vbproj -nologo -v q -clp:ErrorsOnly
 export MONO_IOMAP=all
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
 out=002_ZalneZa/ZalneZaTests/bin/Debug/net48

@@ -180,6 +180,8 @@ Public Class ucFFAss
         ' Sprache ist direkt umschaltbar
         SaveSetting("DranoNia", "OlFeiertage", "CurrLang", intCurrLang.ToString)
         SaveSetting("DranoNia", "OlFeiertage", "LangCode", strLangCode)
+        CurrLang = intCurrLang
+        LangCode = strLangCode
         Thread.CurrentThread.CurrentCulture = New CultureInfo(LangCode)
         Thread.CurrentThread.CurrentUICulture = New CultureInfo(LangCode)
 
