@@ -7,7 +7,7 @@ export MONO_IOMAP=all
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
 out=002_ZalneZa/ZalneZaTests/bin/Debug/net48
 set +e
-xvfb-run -a mono "$runner" "$out/ZalneZaTests.dll" -noshadow -parallel none -xml "$out/results.xml"
+timeout 1200 xvfb-run -a mono "$runner" "$out/ZalneZaTests.dll" -noshadow -parallel none -xml "$out/results.xml"
 rc=$?
 set -e
 python3 - "$out/results.xml" <<'PY'
