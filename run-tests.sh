@@ -4,8 +4,10 @@ set -eu
 cd "$(dirname "$0")"
 dotnet build 002_ZalneZa/ZalneZaTests/ZalneZaTests.vbproj -nologo -v q -clp:ErrorsOnly
 export MONO_IOMAP=all
-runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
+packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
+runner="$packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe"
 out=002_ZalneZa/ZalneZaTests/bin/Debug/net48
+rm -f "$out/results.xml"
 set +e
 timeout 1200 xvfb-run -a mono "$runner" "$out/ZalneZaTests.dll" -noshadow -parallel none -xml "$out/results.xml"
 rc=$?

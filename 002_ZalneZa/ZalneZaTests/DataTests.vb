@@ -7,8 +7,6 @@ Public Class DataTests
 
     Public Sub New()
         Aufraeumen()
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-        Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo("de-DE")
         DatesFromiCal.Clear()
     End Sub
 

@@ -7,8 +7,6 @@ Public Class DialogTests
 
     Public Sub New()
         Aufraeumen()
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-        Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo("de-DE")
         CurrCountry = "DE" : CurrCountryName = "Deutschland"
         CurrBLKT = "BY" : CurrBLKTName = "Bayern"
         CurrYear = 2019

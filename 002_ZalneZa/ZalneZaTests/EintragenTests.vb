@@ -11,8 +11,6 @@ Public Class EintragenTests
     Public Sub New()
         Aufraeumen()
         OutlookHost.OutlookHost.StartAddin(app)
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-        Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo("de-DE")
         Kalender = gobjRDO.GetDefaultFolder(rdoDefaultFolders.olFolderCalendar)
         For Each s In {"JahrVon", "JahrBis"}
             SaveSetting("DranoNia", "OlFeiertage", s, "2019")

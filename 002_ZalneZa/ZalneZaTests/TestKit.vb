@@ -4,7 +4,12 @@
 ''' </summary>
 Public Module TestKit
 
+    ''' <summary>
+    ''' Removes the add-in's settings, log and FF.dat; the thread gets the add-in's culture (de-DE).
+    ''' </summary>
     Public Sub Aufraeumen()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Threading.Thread.CurrentThread.CurrentUICulture = Threading.Thread.CurrentThread.CurrentCulture
         Try
             DeleteSetting("DranoNia")
         Catch ex As Exception
