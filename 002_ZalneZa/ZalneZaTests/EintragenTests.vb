@@ -33,44 +33,50 @@ Public Class EintragenTests
     End Function
 
     <Fact>
-    Public Sub HolidaysOfTheStateGoIntoBothCalendarsWithCategoriesAndPrivate()
+    Public Sub FreeEditionFillsTheFirstCalendarWithTheStatesHolidaysCategoriesAndPrivate()
         Dim schule As RDOFolder2 = Kalender.Folders.Add("Schule")
+        Dim postfach As RDOFolder2 = app.Session.Profile.AddStore("Postfach", TxStoreKind.skPrimaryExchangeMailbox).IPMRootFolder.Folders("Kalender")
         Dim pf As RDOFolder2 = app.Session.Profile.AddStore("Öffentliche Ordner", TxStoreKind.skPublicFolders).IPMRootFolder.Folders.Add("Ferien")
         pf.DefaultItemType = 1
-        Setzen("CountryFerien", "DE", "DEFerien/BLKT", "Bayern", "lstFerienKals", Kalender.FolderPath & ";" & schule.FolderPath,
-               "lstFerienKats", " Urlaub; Schule", "HLDsPrivate", "1", "FerienToPFs", "1",
+        Setzen("CountryFerien", "DE", "DEFerien/BLKT", "Bayern", "lstFerienKals", postfach.FolderPath & ";" & Kalender.FolderPath & ";" & schule.FolderPath,
+               "lstFerienKats", " Grüne Kategorie; Schule", "HLDsPrivate", "1", "FerienToPFs", "1",
                "CountryFeiertage", "DE", "DEFeiertage/BLKT", "Sachsen", "DE/InclFTs", "Neujahr;Buß- und Bettag",
                "lstFeiertageKals", "\\Persönliche Ordner\Gibtsnicht;" & schule.FolderPath)
         Dim intAnzahl As Integer
-        Dim texte = Dialoge(Sub() intAnzahl = FerienFeiertageEintragen())
+        Dim texte = Dialoge(Sub() intAnzahl = FerienFeiertageEintragen(2019, 2019))
 
-        ' Bayern 2019: Winter, Ostern, Pfingsten, Sommer, Herbst (+ Buß- und Bettag), Weihnachten 2019/20
+        ' Bayern 2019: Winter, Ostern, Pfingsten, Sommer, Herbst (+ Buß- und Bettag), Weihnachten 2019/20;
+        ' neither Exchange, public folders nor a second calendar in the free edition
         Assert.Equal(7, Termine(Kalender).Count)
-        Assert.Equal(9, Termine(schule).Count)
+        Assert.Equal(2, Termine(schule).Count)
+        Assert.Empty(Termine(postfach))
         Assert.Empty(Termine(pf))
-        Assert.Equal(16, intAnzahl)
+        Assert.Equal(9, intAnzahl)
         Assert.Contains("Gibtsnicht", texte(0))
-        Assert.Contains("16 Termine", texte(1))
+        Assert.Contains("Exchange Server", texte(1))
+        Assert.Contains("nur ein Kalenderordner", texte(1))
+        Assert.Contains("9 Termine", texte(2))
 
         Dim sommer = Termine(Kalender).Single(Function(t) t.Subject = "Sommerferien")
         Assert.Equal(New Date(2019, 7, 29), sommer.Start)
         Assert.Equal(New Date(2019, 9, 10), sommer.End)
         Assert.True(sommer.AllDayEvent)
         Assert.Equal(2, CInt(sommer.Sensitivity))
-        Assert.Equal("Urlaub;Schule", sommer.Categories)
-        Assert.Equal(New Date(2019, 12, 23), Termine(schule).Single(Function(t) t.Subject = "Weihnachtsferien").Start)
+        Assert.Equal("Grüne Kategorie;Schule", sommer.Categories)
+        Assert.Equal(Redemption.rdoCategoryColor.olCategoryColorGreen, gobjRDO.Categories("Grüne Kategorie").Color)
+        Assert.Equal(New Date(2019, 12, 23), Termine(Kalender).Single(Function(t) t.Subject = "Weihnachtsferien").Start)
 
-        Dim feiertage = Termine(schule).Where(Function(t) t.Subject = "Neujahr" Or t.Subject = "Buß- und Bettag").ToList
+        Dim feiertage = Termine(schule)
         Assert.Equal({New Date(2019, 1, 1), New Date(2019, 11, 20)}, feiertage.Select(Function(t) t.Start).OrderBy(Function(d) d))
         Assert.All(feiertage, Sub(t) Assert.Equal(0, CInt(t.Sensitivity)))
         Assert.All(feiertage, Sub(t) Assert.True(String.IsNullOrEmpty(t.Categories)))
     End Sub
 
     <Fact>
-    Public Sub WithoutSavedCalendarAndListTheStatesHolidaysGoIntoTheDefaultCalendar()
-        Setzen("Ferien", "0", "CountryFeiertage", "AT", "ATFeiertage/BLKT", "Wien", "JahrBis", "2020")
-        Dim texte = Dialoge(Sub() FerienFeiertageEintragen())
-        ' Wien: the 13 holidays of all states and Hl. Leopold, in 2019 and 2020
+    Public Sub WithoutSavedCalendarTheGivenYearsGoIntoTheDefaultCalendar()
+        Setzen("Ferien", "0", "CountryFeiertage", "AT", "ATFeiertage/BLKT", "Wien")
+        Dim texte = Dialoge(Sub() FerienFeiertageEintragen(2019, 2020))
+        ' Wien: the 13 holidays of all states and Hl. Leopold, in 2019 and 2020 (saved: 2019 only)
         Assert.Equal(28, Termine(Kalender).Count)
         Assert.Contains("28 Termine", texte.Single)
         Dim namen = Termine(Kalender).Select(Function(t) t.Subject).ToList

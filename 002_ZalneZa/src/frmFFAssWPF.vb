@@ -40,7 +40,8 @@ Public Class frmFFAssWPF
 
     Private Sub ucFFAss_DoInsert()
         Try
-            modFerienFeiertage.FerienFeiertageEintragen()
+            Dim uc As ucFFAss = ucMain
+            modFerienFeiertage.FerienFeiertageEintragen(CInt(uc.clYearFrom.Text), CInt(uc.clYearTo.Text))
         Catch ex As Exception
             WriteLOG("! DoInsert: " & ex.Message, False, 0)
         End Try

@@ -917,14 +917,14 @@ e1:
     End Function
 
     ''' <summary>
-    ''' Enters the holidays chosen in the dialog into the calendars (OK of ucFFAss); returns the count.
+    ''' Enters the holidays chosen in the dialog for the years intVon to intBis into the calendars
+    ''' (OK of ucFFAss); the free edition fills one calendar and none on Exchange. Returns the count.
     ''' </summary>
-    Public Function FerienFeiertageEintragen() As Integer
+    Public Function FerienFeiertageEintragen(ByVal intVon As Integer, ByVal intBis As Integer) As Integer
         Dim intCount As Integer = 0
         Dim strFehlt As String = ""
+        Dim lstPro As New List(Of String)
         Dim frmInfo As New frmInfoBar
-        Dim intVon As Integer = CInt(GetSetting("DranoNia", "OlFeiertage", "JahrVon", MinJahrFerien.ToString))
-        Dim intBis As Integer = CInt(GetSetting("DranoNia", "OlFeiertage", "JahrBis", MaxJahrFerien.ToString))
 
         Try
             frmInfo.lblInfo.Text = "Ferien und Feiertage werden eingetragen..."
@@ -945,7 +945,17 @@ e1:
                         objKal = gobjRDO.GetFolderFromPath(strKal)
                     Catch ex As Exception
                     End Try
-                    If objKal Is Nothing Then strFehlt &= vbCrLf & strKal Else lstKals.Add(objKal)
+                    If objKal Is Nothing Then
+                        strFehlt &= vbCrLf & strKal
+                    ElseIf GratisVers And (objKal.Store.StoreKind = TxStoreKind.skPrimaryExchangeMailbox Or
+                        objKal.Store.StoreKind = TxStoreKind.skDelegateExchangeMailbox Or
+                        objKal.Store.StoreKind = TxStoreKind.skPublicFolders) Then
+                        lstPro.Add("Zugriff auf Exchange Server wird von dieser Version nicht unterstützt...")
+                    ElseIf GratisVers And lstKals.Count >= 1 Then
+                        lstPro.Add("In dieser Version wird nur ein Kalenderordner unterstützt...")
+                    Else
+                        lstKals.Add(objKal)
+                    End If
                 Next
                 If GetSetting("DranoNia", "OlFeiertage", strMode & "ToPFs", "0") = "1" And Not GratisVers Then
                     For Each objStore As RDOStore In gobjRDO.Stores
@@ -1013,6 +1023,7 @@ e1:
         End Try
 
         If strFehlt <> "" Then MsgBoxError("Folgende Kalender wurden nicht gefunden:" & strFehlt, "", "", False)
+        If lstPro.Count > 0 Then InfoProVersion(Join(lstPro.Distinct.ToArray, vbCrLf), False, "")
         MsgBoxInfo(intCount & " Termine wurden eingetragen.", "", 0, Nothing, "", False)
         Return intCount
     End Function
