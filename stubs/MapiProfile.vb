@@ -14,11 +14,14 @@ Namespace Stubs
         ''' <summary>The Outlook that opened the profile, if any.</summary>
         Public Property Outlook As Microsoft.Office.Interop.Outlook.Application
 
-        ''' <summary>A default profile: the store "Persönliche Ordner" and the six colour categories.</summary>
+        ''' <summary>A default profile: the store "Persönliche Ordner" and the six colour categories of a German Outlook.</summary>
         Public Sub New()
             AddStore("Persönliche Ordner", Redemption.TxStoreKind.skPst)
-            For Each c In {"Red", "Orange", "Yellow", "Green", "Blue", "Purple"}
-                Categories.Add(c & " Category", [Enum].Parse(GetType(Redemption.rdoCategoryColor), "olCategoryColor" & c))
+            ' The names a German Outlook gives them, with their colours
+            Dim names() As String = {"Rote", "Orange", "Gelbe", "Grüne", "Blaue", "Lila"}
+            Dim colours() As String = {"Red", "Orange", "Yellow", "Green", "Blue", "Purple"}
+            For i As Integer = 0 To names.Length - 1
+                Categories.Add(names(i) & " Kategorie", [Enum].Parse(GetType(Redemption.rdoCategoryColor), "olCategoryColor" & colours(i)))
             Next
         End Sub
 

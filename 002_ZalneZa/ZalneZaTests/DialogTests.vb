@@ -36,8 +36,7 @@ Public Class DialogTests
                 Dim pic As PictureBox = frm.pnlLegend.Controls("picLegend" & i)
                 If pic.Visible AndAlso pic.BackColor = zelle.BackColor Then lbl = pic.Tag
             Next
-            Assert.StartsWith("= Sommerferien", lbl.Text)
-            Assert.Contains("29.7.2019-9.9.2019", lbl.Text)
+            Assert.Equal("= Sommerferien 29.7.2019-9.9.2019", lbl.Text)
 
             Ausloesen(lbl, "OnMouseEnter", EventArgs.Empty)
             Assert.Equal(Color.Red, zelle.BackColor)
@@ -125,26 +124,30 @@ Public Class DialogTests
             Assert.Null(Kategorien("Urlaub"))
             Assert.NotNull(Kategorien("Ferien"))
 
+            ' one of the profile's six default categories
+            Dim Waehlen = Sub(strName As String) frm.lvMasterCats.Items.Cast(Of ListViewItem).Single(Function(li) li.Text = strName).Selected = True
+            Waehlen("Blaue Kategorie")
             Dim btnFarbe As Button = frm.grpColors.Controls.Cast(Of Control).OfType(Of Button).Single(Function(b) CStr(b.Tag) = "5")
             btnFarbe.PerformClick()
-            Assert.Equal(5, CInt(Kategorien("Ferien").Color))
+            Assert.Equal(5, CInt(Kategorien("Blaue Kategorie").Color))
             frm.btnColorNone.PerformClick()
-            Assert.Equal(-1, CInt(Kategorien("Ferien").Color))
+            Assert.Equal(-1, CInt(Kategorien("Blaue Kategorie").Color))
 
             frm.clShortcut.SelectedIndex = 3
-            Assert.Equal(3, CInt(Kategorien("Ferien").ShortcutKey))
+            Assert.Equal(3, CInt(Kategorien("Blaue Kategorie").ShortcutKey))
             Assert.Equal("Strg+F4", frm.lvMasterCats.SelectedItems(0).SubItems(1).Text)
-            Dialoge(Sub() frm.btnAdd.PerformClick(), "=Zweite", "Anlegen")
+            Waehlen("Ferien")
             texte = Dialoge(Sub() frm.clShortcut.SelectedIndex = 3)
-            Assert.Contains("bereits für die Kategorie 'Ferien'", texte.Single)
+            Assert.Contains("bereits für die Kategorie 'Blaue Kategorie'", texte.Single)
             Assert.Equal(0, frm.clShortcut.SelectedIndex)
-            Assert.Equal(0, CInt(Kategorien("Zweite").ShortcutKey))
+            Assert.Equal(0, CInt(Kategorien("Ferien").ShortcutKey))
 
+            Waehlen("Blaue Kategorie")
             Dialoge(Sub() frm.btnDelete.PerformClick(), "Nein")
-            Assert.NotNull(Kategorien("Zweite"))
+            Assert.NotNull(Kategorien("Blaue Kategorie"))
             Dialoge(Sub() frm.btnDelete.PerformClick(), "Ja")
-            Assert.Null(Kategorien("Zweite"))
-            Assert.DoesNotContain(frm.lvMasterCats.Items.Cast(Of ListViewItem), Function(li) li.Text = "Zweite")
+            Assert.Null(Kategorien("Blaue Kategorie"))
+            Assert.DoesNotContain(frm.lvMasterCats.Items.Cast(Of ListViewItem), Function(li) li.Text = "Blaue Kategorie")
             frm.Close()
         End Using
     End Sub
