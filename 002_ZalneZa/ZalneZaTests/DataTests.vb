@@ -89,10 +89,10 @@ Public Class DataTests
         FerienLaden("DE")
         Dim Ferien = arrFerien.Skip(1).Take(cntFerien).ToList
         Assert.Equal(16, Ferien.Select(Function(f) f.BLKTKuerzel).Distinct.Count)
-        Dim sommer = Ferien.Single(Function(f) f.BLKTKuerzel = "BY" And f.Bezeichnung = "Sommerferien")
-        Assert.Contains("29.07.2019~09.09.2019", Split(sommer.Termine, ","))
-        Dim herbst = Ferien.Single(Function(f) f.BLKTKuerzel = "BY" And f.Bezeichnung = "Herbstferien")
-        Assert.Contains("20.11.2019", Split(herbst.Termine, ","))
+        ' one line per state, period and year
+        Dim Termine = Function(strName As String) Ferien.Where(Function(f) f.BLKTKuerzel = "BY" And f.Bezeichnung = strName).Select(Function(f) f.Termine).ToList
+        Assert.Contains("29.07.2019~09.09.2019", Termine("Sommerferien"))
+        Assert.Contains("28.10.2019~31.10.2019,20.11.2019", Termine("Herbstferien"))
         FerienLaden("CH")
         Assert.Contains(arrFerien.Skip(1).Take(cntFerien), Function(f) f.BLKTKuerzel = "ZH" And f.Bundesland.StartsWith("ZH"))
     End Sub

@@ -106,8 +106,8 @@ Friend Class frmMsgBoxEx
         End If
 
         ' Text
-        Dim lblPrompt As New Label With {.Text = strPrompt, .Location = New Point(x, 12)}
-        lblPrompt.Size = TextRenderer.MeasureText(strPrompt & " ", Font, New Size(420, 0), TextFormatFlags.WordBreak) + New Size(4, 4)
+        Dim lblPrompt As New Label With {.Text = strPrompt, .Location = New Point(x, 12), .UseMnemonic = False}
+        lblPrompt.Size = TextRenderer.MeasureText(strPrompt & " ", Font, New Size(420, 0), TextFormatFlags.WordBreak Or TextFormatFlags.NoPrefix) + New Size(4, 4)
         Controls.Add(lblPrompt)
         y = 12 + Math.Max(lblPrompt.Height, 32) + 12
         Dim intWidth As Integer = Math.Max(lblPrompt.Right, x + 260)
