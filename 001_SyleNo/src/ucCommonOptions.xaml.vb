@@ -140,9 +140,9 @@ Public Class ucCommonOptions
                 clLanguage.IsEnabled = False
             Else
                 clLanguage.ItemsSource = lstItems
-                clLanguage.SelectedIndex = iIdx
             End If
             clLanguage.ItemsSource = lstItems
+            clLanguage.SelectedIndex = iIdx
 
             ' Check whether common value for currLang exists under CommSect
             strVal = GetSetting(txtApp, txtCommSect, "CurrLang")
@@ -152,7 +152,8 @@ Public Class ucCommonOptions
             End If
             CurrLang = CInt(strVal)
 
-            lblLanguageTXT.IsEnabled = IsMultiLanguage : clLanguage.IsEnabled = IsMultiLanguage
+            ' The stand-in German entry keeps the combo disabled.
+            lblLanguageTXT.IsEnabled = IsMultiLanguage : clLanguage.IsEnabled = IsMultiLanguage And clLanguage.IsEnabled
 
             strVal = GetSetting(txtApp, txtSect, "DoProto", "0")
             cbDoProto.IsChecked = (strVal = "1")
@@ -169,12 +170,12 @@ Public Class ucCommonOptions
                 ' Hidden rather than Collapsed keeps the layout from shifting.
                 lblMailerLOG.Visibility = System.Windows.Visibility.Hidden
             End If
-            ' Startup turns False only when InitUC gets this far. An exception above, such as a
-            ' subfolder name that CultureInfo rejects or a non-numeric CurrLang, leaves the
-            ' selection and checkbox handlers inert.
-            Startup = False
         Catch ex As Exception
             Debug.Print("! " & Me.Name & "/" & "ucCommonOptions_Initialized:" & ex.Message)
+        Finally
+            ' Startup turns False even after an exception above, such as a subfolder name that
+            ' CultureInfo rejects or a non-numeric CurrLang, so the handlers still save changes.
+            Startup = False
         End Try
     End Sub
     Private Sub SwitchLanguage()
@@ -202,11 +203,6 @@ Public Class ucCommonOptions
         Dim AddInListStr As String = ""
 
         On Error Resume Next
-        If Err.Number <> 0 Then
-            Beep()
-            MsgBox(gobjApplication.Name & IIf(CurrLang = 0, " nicht gefunden...", " not running..."), MsgBoxStyle.Exclamation, txtTitel)
-            Exit Sub
-        End If
 
         ' Only Excel reports XLA/XLL add-ins through AddIns. Every host is asked for COMAddIns.
         ' All members are late-bound on gobjApplication.
@@ -221,6 +217,14 @@ Public Class ucCommonOptions
         For Each comaddin In gobjApplication.COMAddIns
             AddInListStr = AddInListStr + comaddin.Description + " (" + IIf(comaddin.Connect, "On", "Off") + ")" + vbNewLine
         Next
+
+        ' Any error above means the host application could not be asked: warn instead of
+        ' passing on a partial list.
+        If Err.Number <> 0 Then
+            Beep()
+            MsgBox(gobjApplication.Name & IIf(CurrLang = 0, " nicht gefunden...", " not running..."), MsgBoxStyle.Exclamation, txtTitel)
+            Exit Sub
+        End If
 
         RaiseEvent ucCO_AddInList(AddInListStr)
     End Sub

@@ -1,6 +1,7 @@
 ''' <summary>
 ''' The add-in as the stand-in host loads it: start-up, the ribbon buttons and shutdown, and the
-''' branches they rest on (InitRDOs, the duplicate data file warning, the icon list).
+''' branches they rest on (InitRDOs, the duplicate data file warning, the icon list, the mail
+''' account lookup).
 ''' </summary>
 Public Class AddinTests
     Implements IDisposable
@@ -104,6 +105,14 @@ Public Class AddinTests
         app.Session.Profile.AddStore("Archiv", TxStoreKind.skPst)
         Dim texte = Dialoge(Sub() Starten())
         Assert.Contains("mehr als eine Datendatei mit dem Namen 'Archiv'", texte.Single)
+    End Sub
+
+    <Fact>
+    Public Sub MailWithoutAccountGetsTheDefaultAccountsName()
+        Dim s As RDOSession = OutlookUtilities.LogOnSession(Nothing, Nothing, False, False)
+        s.Accounts.Add(New RDOPOP3Account With {.Name = "Privat", .AccountType = rdoAccountType.atPOP3, .UserName = "ich", .SMTPAddress = "ich@example.org"})
+        Dim mail As RDOMail = s.GetDefaultFolder(rdoDefaultFolders.olFolderInbox).Items.Add()
+        Assert.Equal("Privat", GetMailAccount(mail, s))
     End Sub
 
     <Fact>

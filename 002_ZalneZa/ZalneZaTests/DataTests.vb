@@ -128,7 +128,9 @@ Public Class DataTests
         Assert.Equal("Sommerferien", termine(0).SUMMARY)
         Assert.Equal(New Date(2020, 7, 27), termine(0).DTSTART)
         Assert.Equal(New Date(2020, 9, 8), termine(0).DTEND)
-        Assert.Equal(New Date(2020, 10, 31, 8, 0, 0), termine(1).DTSTART)
+        ' 8:00 UTC, kept as local time
+        Assert.Equal(DateTimeKind.Local, termine(1).DTSTART.Kind)
+        Assert.Equal(New Date(2020, 10, 31, 8, 0, 0, DateTimeKind.Utc), termine(1).DTSTART.ToUniversalTime)
         Assert.Equal(New Date(2020, 10, 31, 8, 0, 0), ConvertiCalDateToDate("20201031T080000"))
 
         Dim dritte = DatesFromiCal(2)

@@ -292,6 +292,12 @@ Public Class frmEditCats
 		Dim NewCat As String = InpBoxEx("Bitte den neuen Namen für Kategorie '" & OldCat & "' eingeben:", "Kategorie umbenennen", OldCat, eIcons.vbQuestion, "Umbenennen", "Bitte beachten Sie, dass nur der Name der Kategorie umbenannt wird, sie bleibt jedoch den Elementen, denen sie bisher zugeordnet war, unter dem alten Namen weiterhin zugeordnet!", False, "", False, False)
 		' Changes of case only are ignored.
 		If NewCat = "" OrElse NewCat.ToLower = OldCat.ToLower Then Exit Sub
+		' The names are read anew, so earlier renames and deletes count.
+		GetCatListFromReg()
+		If dctCategories.ContainsKey(NewCat) Then
+			MsgBoxError("Eine Kategorie '" & NewCat & "' ist bereits vorhanden!", "", "", False)
+			Exit Sub
+		End If
 		lvMasterCats.SelectedItems(0).Text = NewCat
 		Dim NewRDOCateg As RDOCategory = gobjRDO.Categories(OldCat)
 		gobjRDO.Categories(OldCat).Name = NewCat

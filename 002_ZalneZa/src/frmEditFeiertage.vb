@@ -165,7 +165,8 @@ Public Class frmEditFeiertage
                             Else
                                 ' The column holds region names, but both the code and the name of
                                 ' the current region are tested.
-                                BLKTSelected = (BLs.Contains(CurrBLKT & ",")) Or (BLs.Contains(CurrBLKTName & ","))
+                                ' A leading ", " keeps "Sachsen" from matching inside "Niedersachsen".
+                                BLKTSelected = ((", " & BLs).Contains(", " & CurrBLKT & ",")) Or ((", " & BLs).Contains(", " & CurrBLKTName & ","))
                                 .Items(Index).Checked = BLKTSelected
                             End If
                         End If

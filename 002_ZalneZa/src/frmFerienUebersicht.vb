@@ -17,6 +17,7 @@ Public Class frmFerienUebersicht
     ''' </summary>
     Private arrMarkedSubitems As List(Of ListViewItem.ListViewSubItem) = New List(Of ListViewItem.ListViewSubItem)
     Private clrMarkedSubitems As Color = Color.Transparent
+    Private fntDays As Font
 
 #End Region
 
@@ -192,7 +193,9 @@ Public Class frmFerienUebersicht
                     If iDay >= k Then
                         datCurrDay = DateSerial(ThisYear, j, k)
                         lsiFerien = litFerien.SubItems.Add(Format(datCurrDay, "ddd") & ", " & Format(datCurrDay, "d."))
-                        lsiFerien.Font = New Font(lsiFerien.Font.Name, 7)
+                        ' One font serves every day cell of the form.
+                        If fntDays Is Nothing Then fntDays = New Font(lsiFerien.Font.Name, 7)
+                        lsiFerien.Font = fntDays
                         If datCurrDay.DayOfWeek = DayOfWeek.Saturday Then
                             lsiFerien.ForeColor = Color.Red
                         ElseIf datCurrDay.DayOfWeek = DayOfWeek.Sunday Then
@@ -389,6 +392,8 @@ Public Class frmFerienUebersicht
                     ' DrawImage takes the destination rectangle first, so the 16x10 flag lands at
                     ' rows 3 to 12 of the 16x16 bitmap, centred vertically (3 + 10 + 3 = 16).
                     g.DrawImage(thumb, src, dest, GraphicsUnit.Pixel)
+                    g.Dispose()
+                    thumb.Dispose()
 
                     img = bm
                 End If

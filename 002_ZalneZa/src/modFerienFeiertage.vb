@@ -225,14 +225,13 @@ Public Module modFerienFeiertage
 
         Try
             If Not IO.Directory.Exists(IO.Path.Combine(AppDataPath, "iCal")) Then IO.Directory.CreateDirectory(IO.Path.Combine(AppDataPath, "iCal"))
-            ' The file is opened with overwrite before the request is sent, so it exists even when
-            ' the download fails.
-            Dim sw As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(IO.Path.Combine(AppDataPath, "iCal", strFileName), False)
-
             strFromWebserver.Method = "GET"
             strFromWebserver.AutomaticDecompression = DecompressionMethods.GZip Or DecompressionMethods.Deflate
             oResponse = strFromWebserver.GetResponse
             oReader = New IO.StreamReader(oResponse.GetResponseStream)
+            ' The file is opened with overwrite only once the server has answered, so a failed
+            ' download leaves an earlier file as it was.
+            Dim sw As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(IO.Path.Combine(AppDataPath, "iCal", strFileName), False)
 
             sw.WriteLine(oReader.ReadToEnd)
             sw.Flush()
@@ -437,8 +436,8 @@ Public Module modFerienFeiertage
     End Sub
 
     ''' <summary>
-    ''' Converts "dd.MM.yyyy" or "dd.MM.yyyy HH:mm:ss" into the UI culture's short date pattern; any
-    ''' time part is dropped.
+    ''' Converts "dd.MM.yyyy" or "dd.MM.yyyy HH:mm:ss" into the current culture's short date
+    ''' pattern; any time part is dropped.
     ''' </summary>
     Public Function MyDT2UserDT(strDatetime As String) As String
         On Error Resume Next
@@ -447,7 +446,7 @@ Public Module modFerienFeiertage
 
         strDatetime = strDatetime.Trim
 
-        Dim UserSDF As String = System.Threading.Thread.CurrentThread.CurrentUICulture.DateTimeFormat.ShortDatePattern
+        Dim UserSDF As String = System.Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.ShortDatePattern
         Dim CalSDF As String
         Dim dt As Date
 

@@ -461,10 +461,14 @@ Module modOutlokSubs
             For Each strProp In arrProps
                 For Each objProp In objMail.UserProperties
                     If objProp.Name.StartsWith(strProp) Then
+                        Err.Clear()
                         objProp.Delete()
-                        blnFound = True
-                        blnRestart = True
-                        Exit For
+                        ' A property that can't be deleted is passed over, so the loop still ends.
+                        If Err.Number = 0 Then
+                            blnFound = True
+                            blnRestart = True
+                            Exit For
+                        End If
                     End If
                 Next
                 If blnFound Then Exit For
@@ -1016,9 +1020,9 @@ Module modOutlokSubs
 
                 End Select
 
-                ' The default account is the first entry in account order, taken before the sort
-                ' below can move it.
-                If cntAccounts = 1 Then gstrDefAccount = arrAccounts(cntAccounts)
+                ' The default account is the name of the first account in account order, taken
+                ' before the sort below can move it.
+                If cntAccounts = 1 Then gstrDefAccount = strTmp
 
                 WriteLOG("Account found: " & objRDOAccount.AccountTypeStr & " -> " & arrAccounts(cntAccounts), False, 0)
 
@@ -1335,9 +1339,10 @@ Exit_Here:
             SearchDone = False
             .Start()
 
-            ' This loop has no time limit. It polls every 10 ms and pumps messages with DoEvents
-            ' until the OnSearchComplete handler sets SearchDone.
-            Do While Not SearchDone
+            ' It polls every 10 ms and pumps messages with DoEvents until the OnSearchComplete
+            ' handler sets SearchDone, or for 30 seconds when the search never completes.
+            Dim datTimeout As Date = Now.AddSeconds(30)
+            Do While Not SearchDone And Now < datTimeout
                 System.Threading.Thread.Sleep(10)
                 DoEvents()
             Loop
@@ -1347,7 +1352,7 @@ Exit_Here:
 
                 ' Get EntryID to recreate item
                 strEntryID = .Items.Item(1).EntryID
-                strParentStoreID = .Items.Item(1).Parent.EntryID
+                strParentStoreID = .Items.Item(1).Parent.StoreID
 
                 Err.Clear()
                 ' The contact is reopened by EntryID through the session, so cnt does not depend

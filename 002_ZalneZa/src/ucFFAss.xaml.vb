@@ -425,7 +425,8 @@ Public Class ucFFAss
 
             If Not Startup Then SaveSetting("DranoNia", "OlFeiertage", Name, IIf(sender.IsChecked, "1", "0"))
         Catch exc As Exception
-
+            WriteLOG("! cbFerienToPFs_Checked: " & exc.Message, False, 0)
+            MsgBoxError(exc.Message, "", "", False)
         End Try
 
     End Sub

@@ -39,6 +39,7 @@ Public Class ucSelectCategories
             Dim bs As New System.IO.MemoryStream
             Dim bitmapImage As New System.Windows.Media.Imaging.BitmapImage
             bmp.Save(bs, Drawing.Imaging.ImageFormat.Png)
+            bmp.Dispose()
             bitmapImage.BeginInit()
             bitmapImage.StreamSource = bs
             bitmapImage.EndInit()
@@ -83,14 +84,14 @@ Public Class ucSelectCategories
             End If
 
             ' Mode "HLD" reads lstFerienKats, and every other mode reads lstFeiertageKats. A
-            ' ";" is appended so the last stored name also ends in ";". For example, "A;B"
-            ' becomes "A;B;" and "B;" is then found.
+            ' category is selected when one of the ";"-separated names, trimmed, equals it, so
+            ' "B" is not found in " AB".
             strKey = IIf(Mode = "HLD", "lstFerienKats", "lstFeiertageKats")
             strCatsRegVal = GetSetting("DranoNia", "OlFeiertage", strKey, "") & ";"
             For Each CatName In dctCategories.Keys
                 objNewItem = New CatItem
                 With objNewItem
-                    .Selected = InStr(strCatsRegVal, CatName & ";") <> 0
+                    .Selected = Array.Exists(Split(strCatsRegVal, ";"), Function(s) Trim(s) = CatName)
                     ' The category colour is used as the index into gilIcons. If conversion
                     ' fails, the item gets no icon.
                     .CatImage = GetImageFromImageList(dctCategories(CatName).Color, gilIcons)
