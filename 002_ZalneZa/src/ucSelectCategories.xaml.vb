@@ -87,7 +87,7 @@ Public Class ucSelectCategories
             ' category is selected when one of the ";"-separated names, trimmed, equals it, so
             ' "B" is not found in " AB".
             strKey = IIf(Mode = "HLD", "lstFerienKats", "lstFeiertageKats")
-            strCatsRegVal = GetSetting("DranoNia", "OlFeiertage", strKey, "") & ";"
+            strCatsRegVal = GetSetting("DranoNia", "OlFeiertage", strKey, "")
             For Each CatName In dctCategories.Keys
                 objNewItem = New CatItem
                 With objNewItem
