@@ -395,7 +395,7 @@ Namespace Redemption
         ''' RDOContactItem); without a class, the folder's kind of item.
         ''' </summary>
         Public Overloads Function Add(Optional messageClass As String = "") As RDOMail
-            If messageClass = "" Then messageClass = If(Owner.DefaultItemType = 1, "IPM.Appointment", If(Owner.DefaultItemType = 2, "IPM.Contact", "IPM.Note"))
+            If messageClass = "" Then messageClass = If(Owner.DefaultItemType = rdoItemType.olAppointmentItem, "IPM.Appointment", If(Owner.DefaultItemType = rdoItemType.olContactItem, "IPM.Contact", "IPM.Note"))
             Dim m As RDOMail = If(messageClass.StartsWith("IPM.Appointment"), New RDOAppointmentItem, If(messageClass.StartsWith("IPM.Contact"), New RDOContactItem, New RDOMail))
             m.MessageClass = messageClass
             m.Parent = Owner

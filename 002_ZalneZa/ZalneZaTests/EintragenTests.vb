@@ -37,7 +37,7 @@ Public Class EintragenTests
         Dim schule As RDOFolder2 = Kalender.Folders.Add("Schule")
         Dim postfach As RDOFolder2 = app.Session.Profile.AddStore("Postfach", TxStoreKind.skPrimaryExchangeMailbox).IPMRootFolder.Folders("Kalender")
         Dim pf As RDOFolder2 = app.Session.Profile.AddStore("Öffentliche Ordner", TxStoreKind.skPublicFolders).IPMRootFolder.Folders.Add("Ferien")
-        pf.DefaultItemType = 1
+        pf.DefaultItemType = rdoItemType.olAppointmentItem
         Setzen("CountryFerien", "DE", "DEFerien/BLKT", "Bayern", "lstFerienKals", postfach.FolderPath & ";" & Kalender.FolderPath & ";" & schule.FolderPath,
                "lstFerienKats", " Grüne Kategorie; Schule", "HLDsPrivate", "1", "FerienToPFs", "1",
                "CountryFeiertage", "DE", "DEFeiertage/BLKT", "Sachsen", "DE/InclFTs", "Neujahr;Buß- und Bettag",

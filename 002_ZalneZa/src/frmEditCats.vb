@@ -124,8 +124,8 @@ Public Class frmEditCats
 		If lvMasterCats.SelectedItems.Count = 0 Then Exit Sub
 		Dim Cat As String = lvMasterCats.SelectedItems(0).Text
 		Dim lngColorCode As Integer = gobjRDO.Categories(Cat).Color
-		' Colour -1 is shown as the "Keine" button, whose Tag is "0".
-		If lngColorCode = -1 Then lngColorCode = 0
+		' No colour is shown as the "Keine" button, whose Tag is "0".
+		If lngColorCode = rdoCategoryColor.olCategoryColorNone Then lngColorCode = 0
 		For Each btn As Button In arrButtons
 			If btn.Tag = lngColorCode Then
 				btn.BackColor = Color.Orange
@@ -164,8 +164,8 @@ Public Class frmEditCats
 		li.ImageIndex = sender.Tag
 		Dim strKey As String = li.Text
 		Dim lColor As Integer = sender.Tag
-		' Tag 0 belongs to the "Keine" button and is stored as colour -1.
-		If lColor = 0 Then lColor = -1
+		' Tag 0 belongs to the "Keine" button and is stored as no colour.
+		If lColor = 0 Then lColor = rdoCategoryColor.olCategoryColorNone
 		Dim eKey As rdoCategoryShortcutKey = gobjRDO.Categories.Item(strKey).ShortcutKey
 		' On application version 12 the category is removed and added again with the new colour
 		' and its old shortcut; the reference taken before Remove is used only for logging.

@@ -628,7 +628,7 @@ Module modOutlokSubs
         ' When 999999 is already used, the user gets a message and the function returns "".
         If intMaxTMsg >= 999999 Then
             If DoSounds Then Beep()
-            MsgBox(IIf(CurrLang = 0, "Automatische Nummerierung konnte keine freie Nummer finden...", "Automatic numbering wasn't able to find an unused number..."), MsgBoxStyle.Exclamation, txtTitel)
+            MsgBox(IIf(CurrLang = SprachCode.Deutsch, "Automatische Nummerierung konnte keine freie Nummer finden...", "Automatic numbering wasn't able to find an unused number..."), MsgBoxStyle.Exclamation, txtTitel)
         Else
             If intMaxTMsg = 0 Then
                 intMaxTMsg += 1
@@ -1502,7 +1502,7 @@ Exit_Here:
             Err.Clear()
             gobjRDO = RedemptionLoader.new_RDOSession()
             If Err.Number <> 0 Or gobjRDO Is Nothing Then
-                strMsg = IIf(CurrLang = 0, "Fehler bei Initialisierung der RDO-Schnittstelle: ", "Error initializing RDO interface: ")
+                strMsg = IIf(CurrLang = SprachCode.Deutsch, "Fehler bei Initialisierung der RDO-Schnittstelle: ", "Error initializing RDO interface: ")
                 InitRDOs = False
                 OutlookInstalled = False
                 If DoSounds Then Beep()
