@@ -96,7 +96,7 @@ Public Class ucCommonOptions
         Dim strTempPath As String = AppDomain.CurrentDomain.BaseDirectory
         Dim dir As New DirectoryInfo(strTempPath)
         Dim strTempImg As String = ""
-        Dim admstr As stComboItem = Nothing
+        Dim objItem As stComboItem = Nothing
 
         Try
             CurrLang = CInt(GetSetting(txtApp, txtSect, "CurrLang", "0"))
@@ -109,14 +109,14 @@ Public Class ucCommonOptions
             For Each dir In dir.GetDirectories
                 If dir.Name.Length = 2 Then
                     Dim objCultureInfo As CultureInfo = CultureInfo.GetCultureInfo(dir.Name)
-                    admstr = New stComboItem
-                    With admstr
+                    objItem = New stComboItem
+                    With objItem
                         .ItemText = StrConv(objCultureInfo.NativeName, VbStrConv.ProperCase)
                         strTempImg = dir.Name & "_16.png"
                         .ItemIcon = GetBitmapImageFromRes(strTempImg)
                         .Tag = objCultureInfo.TextInfo.CultureName
                     End With
-                    lstItems.Add(admstr)
+                    lstItems.Add(objItem)
                     ' A stored code like "de-DE" matches folder "de". With no match, the first
                     ' entry is selected.
                     If LangCode.StartsWith(dir.Name) Then iIdx = iCtr
@@ -128,14 +128,14 @@ Public Class ucCommonOptions
             ' With no translation folders, a single German entry stands in and the stored LangCode
             ' is written back.
             If lstItems.Count = 0 Then
-                admstr = New stComboItem
-                With admstr
+                objItem = New stComboItem
+                With objItem
                     .ItemText = "Deutsch"
                     strTempImg = "de_16.png"
                     .ItemIcon = GetBitmapImageFromRes(strTempImg)
                     .Tag = "de-DE"
                 End With
-                lstItems.Add(admstr)
+                lstItems.Add(objItem)
                 SaveSetting(txtApp, txtSect, "LangCode", LangCode)
                 clLanguage.IsEnabled = False
             Else

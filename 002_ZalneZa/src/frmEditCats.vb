@@ -170,13 +170,13 @@ Public Class frmEditCats
 		' On application version 12 the category is removed and added again with the new colour
 		' and its old shortcut; the reference taken before Remove is used only for logging.
 		If GetOutlookVersion() = 12 Then
-			Dim NewRDOCateg As RDOCategory = gobjRDO.Categories(strKey)
+			Dim OldRDOCateg As RDOCategory = gobjRDO.Categories(strKey)
 			gobjRDO.Categories.Remove(strKey)
 			DoEvents()
 			gobjRDO.Categories.Add(strKey, lColor, eKey)
 			DoEvents()
-			If DoProto Then ListCategories("New color", NewRDOCateg)
-			NewRDOCateg = Nothing
+			If DoProto Then ListCategories("New color", OldRDOCateg)
+			OldRDOCateg = Nothing
 		Else
 			' The interim colour 999 makes the final assignment a real change even when lColor
 			' equals the stored colour; the rename round trip leaves the name as it was.
@@ -218,13 +218,13 @@ Public Class frmEditCats
 		' On version 12 the category is removed and added again with its old colour and the new
 		' shortcut.
 		If GetOutlookVersion() = 12 Then
-			Dim NewRDOCateg As RDOCategory = gobjRDO.Categories(strKey)
+			Dim OldRDOCateg As RDOCategory = gobjRDO.Categories(strKey)
 			gobjRDO.Categories.Remove(strKey)
 			DoEvents()
 			gobjRDO.Categories.Add(strKey, lColor, eNewKey)
 			DoEvents()
-			If DoProto Then ListCategories("New shortcut", NewRDOCateg)
-			NewRDOCateg = Nothing
+			If DoProto Then ListCategories("New shortcut", OldRDOCateg)
+			OldRDOCateg = Nothing
 		Else
 			' An interim key is written first, so the final assignment of eNewKey is a change from
 			' the stored value.
@@ -268,10 +268,10 @@ Public Class frmEditCats
 		Dim lngIndex As Integer = lvMasterCats.SelectedIndices(0)
 		If Not MsgBoxJN("Kategorie '" & Cat & "' wirklich löschen?", eIcons.vbExclamation, "Bitte beachten Sie, dass nur die Kategorie in der Kategorienliste gelöscht wird, sie bleibt jedoch den Elementen, denen sie bisher zugeordnet war, auch weiterhin zugeordnet!") Then Exit Sub
 
-		Dim NewRDOCateg As RDOCategory = gobjRDO.Categories(Cat)
+		Dim OldRDOCateg As RDOCategory = gobjRDO.Categories(Cat)
 		gobjRDO.Categories.Remove(Cat)
 		DoEvents()
-		ListCategories("Categorie deleted", NewRDOCateg)
+		ListCategories("Categorie deleted", OldRDOCateg)
 		With lvMasterCats
 			.Items.RemoveAt(lngIndex)
 			If .Items.Count > 0 Then
@@ -299,9 +299,9 @@ Public Class frmEditCats
 			Exit Sub
 		End If
 		lvMasterCats.SelectedItems(0).Text = NewCat
-		Dim NewRDOCateg As RDOCategory = gobjRDO.Categories(OldCat)
+		Dim OldRDOCateg As RDOCategory = gobjRDO.Categories(OldCat)
 		gobjRDO.Categories(OldCat).Name = NewCat
 		DoEvents()
-		ListCategories("Categorie renamed", NewRDOCateg)
+		ListCategories("Categorie renamed", OldRDOCateg)
 	End Sub
 End Class

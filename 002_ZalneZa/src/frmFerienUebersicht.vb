@@ -211,12 +211,12 @@ Public Class frmFerienUebersicht
             Next
             .Columns(1).AutoResize(ColumnHeaderAutoResizeStyle.ColumnContent)
             .Columns(1).Tag = .Columns(1).Width
-            Dim b As Integer
+            Dim intColWidth As Integer
             ' The remaining width is shared by the twelve month columns. For example, a list 922
             ' wide with column 1 at 60 gives CInt(862 / 12) = 72.
-            b = CInt((.Width - .Columns(1).Width) / (.Columns.Count - 1))
+            intColWidth = CInt((.Width - .Columns(1).Width) / (.Columns.Count - 1))
             For i = 1 To .Columns.Count - 1
-                .Columns(i).Width = b
+                .Columns(i).Width = intColWidth
                 .Columns(i).Tag = .Columns(i).Width
             Next
 
@@ -483,18 +483,18 @@ Public Class frmFerienUebersicht
 
     Private Sub lvFerien_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles lvFerien.MouseLeave
         Dim lblLegend As Label
-        Dim pic(7) As Label
+        Dim lbl(7) As Label
 
-        pic(0) = lblLegend1
-        pic(1) = lblLegend2
-        pic(2) = lblLegend3
-        pic(3) = lblLegend4
-        pic(4) = lblLegend5
-        pic(5) = lblLegend6
-        pic(6) = lblLegend7
-        pic(7) = lblLegend8
+        lbl(0) = lblLegend1
+        lbl(1) = lblLegend2
+        lbl(2) = lblLegend3
+        lbl(3) = lblLegend4
+        lbl(4) = lblLegend5
+        lbl(5) = lblLegend6
+        lbl(6) = lblLegend7
+        lbl(7) = lblLegend8
 
-        For Each lblLegend In pic
+        For Each lblLegend In lbl
             lblLegend.ForeColor = Color.Black
             lblLegend.BackColor = Color.Transparent
         Next

@@ -218,16 +218,16 @@ Public Module modFerienFeiertage
     End Function
 
     Public Sub DownloadiCal(iCalURL As String)
-        Dim strFromWebserver As HttpWebRequest = HttpWebRequest.Create(PrepareiCalURL(iCalURL))
+        Dim objRequest As HttpWebRequest = HttpWebRequest.Create(PrepareiCalURL(iCalURL))
         Dim oResponse As WebResponse = Nothing
         Dim oReader As IO.StreamReader = Nothing
         Dim strFileName As String = GetFileNameOfiCal(iCalURL)
 
         Try
             If Not IO.Directory.Exists(IO.Path.Combine(AppDataPath, "iCal")) Then IO.Directory.CreateDirectory(IO.Path.Combine(AppDataPath, "iCal"))
-            strFromWebserver.Method = "GET"
-            strFromWebserver.AutomaticDecompression = DecompressionMethods.GZip Or DecompressionMethods.Deflate
-            oResponse = strFromWebserver.GetResponse
+            objRequest.Method = "GET"
+            objRequest.AutomaticDecompression = DecompressionMethods.GZip Or DecompressionMethods.Deflate
+            oResponse = objRequest.GetResponse
             oReader = New IO.StreamReader(oResponse.GetResponseStream)
             ' The file is opened with overwrite only once the server has answered, so a failed
             ' download leaves an earlier file as it was.
@@ -592,7 +592,7 @@ Public Module modFerienFeiertage
     ''' DE, AT, CH, then holiday definitions.
     ''' </summary>
     Public Sub CreateDATFile()
-        Dim co As String = "D:\VS\_VSShared_\Ferien und Feiertage\"
+        Dim strFolder As String = "D:\VS\_VSShared_\Ferien und Feiertage\"
         Dim fn As String
         Dim strSaveTo As String = ""
         Dim arrCountries() As String = {"DE", "AT", "CH"}
@@ -620,11 +620,11 @@ Public Module modFerienFeiertage
         strDefMSG = My.Resources.Feiertage
         strDefMSG = StrToBase64(strDefMSG)
         strSaveTo &= strDefMSG
-        fn = co & "FF.dat"
+        fn = strFolder & "FF.dat"
         SaveTextFile(strSaveTo, fn, System.Text.Encoding.Default)
 
         MsgBoxInfo("DAT file created...", "", 0, Nothing, "", False)
-        runURL(co, ProcessWindowStyle.Normal, False)
+        runURL(strFolder, ProcessWindowStyle.Normal, False)
     End Sub
 
     ''' <summary>
@@ -824,7 +824,7 @@ Public Module modFerienFeiertage
         ' --- Parameter:   strSection:         Name des INI-Bereichs
         ' ---              aOutputArray:       Output-Array
         ' ------------------------------------------------------------------------------------------------------------------------
-        Dim dummy As Object
+        Dim arrLines As Object
         Dim i As Integer
         Dim j As Integer
         ' FF.dat holds five Base64 lines: year range, the DE, AT and CH holiday tables, and, at
@@ -837,33 +837,33 @@ Public Module modFerienFeiertage
 
         If File.Exists(fn) Then
             strAllValues = LoadTextFile(fn, Nothing, System.Text.Encoding.Default)
-            dummy = Split(strAllValues, vbCrLf)
-            strAllValues = StrFromBase64(dummy(4))
+            arrLines = Split(strAllValues, vbCrLf)
+            strAllValues = StrFromBase64(arrLines(4))
         Else
             strAllValues = My.Resources.Feiertage
         End If
         If strAllValues.Contains(vbCrLf) Then
-            dummy = Split(strAllValues, vbCrLf)
+            arrLines = Split(strAllValues, vbCrLf)
         ElseIf strAllValues.Contains(vbCr) Then
-            dummy = Split(strAllValues, vbCr)
+            arrLines = Split(strAllValues, vbCr)
         Else
-            dummy = Split(strAllValues, vbLf)
+            arrLines = Split(strAllValues, vbLf)
         End If
         strAllValues = ""
         ' A blank line ends the scan, so every section must come before the first blank line.
-        For i = 0 To UBound(dummy)
-            If Trim(dummy(i)) = "" Then
+        For i = 0 To UBound(arrLines)
+            If Trim(arrLines(i)) = "" Then
                 Exit For
             Else
-                If dummy(i) = "[" & strSection & "]" Then
-                    For j = i + 1 To UBound(dummy)
+                If arrLines(i) = "[" & strSection & "]" Then
+                    For j = i + 1 To UBound(arrLines)
                         ' A section runs until the next line starting with "["; the last section
                         ' runs to the end of the text.
-                        If Left(dummy(j), 1) = "[" Then
+                        If Left(arrLines(j), 1) = "[" Then
                             CodeFound = True
                             Exit For
                         Else
-                            strAllValues = strAllValues & dummy(j) & vbCrLf
+                            strAllValues = strAllValues & arrLines(j) & vbCrLf
                         End If
                     Next j
                 End If

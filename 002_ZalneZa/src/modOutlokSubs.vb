@@ -1606,7 +1606,7 @@ Exit_Here:
         Dim objNs As Outlook.NameSpace = Nothing
         Dim objExplorer As Outlook.Explorer = Nothing
         Dim blnRet As Boolean = False
-        Dim strDate As Date
+        Dim datTimeout As Date
 
         Try
 
@@ -1626,8 +1626,8 @@ Exit_Here:
                     gobjRDO.Offline = True
                     If DoProto Then WriteLOG("Switched to Offline mode...", False, 0)
                     Threading.Thread.Sleep(10)
-                    strDate = Now.AddSeconds(5)
-                    Do While Not objNs.Offline And Now < strDate
+                    datTimeout = Now.AddSeconds(5)
+                    Do While Not objNs.Offline And Now < datTimeout
                         Threading.Thread.Sleep(10)
                     Loop
                 End If
@@ -1663,8 +1663,8 @@ Exit_Here:
                         If DoProto Then WriteLOG("GoOffline/objExp is nothing...", False, 0)
                     End If
                     If blnRet Then
-                        strDate = Now.AddSeconds(5)
-                        Do While Not objNs.Offline And Now < strDate
+                        datTimeout = Now.AddSeconds(5)
+                        Do While Not objNs.Offline And Now < datTimeout
                             Threading.Thread.Sleep(10)
                         Loop
                     End If
@@ -1697,7 +1697,7 @@ Exit_Here:
         Dim objNs As Outlook.NameSpace
         Dim objExplorer As Outlook.Explorer
         Dim blnRet As Boolean = False
-        Dim strDate As Date
+        Dim datTimeout As Date
 
         Try
 
@@ -1716,8 +1716,8 @@ Exit_Here:
                 gobjRDO.Offline = False
                 If DoProto Then WriteLOG("Switched to Online mode...", False, 0)
                 Threading.Thread.Sleep(10)
-                strDate = Now.AddSeconds(5)
-                Do While objNs.Offline And Now < strDate
+                datTimeout = Now.AddSeconds(5)
+                Do While objNs.Offline And Now < datTimeout
                     Threading.Thread.Sleep(10)
                     DoEvents()
                 Loop
@@ -1752,8 +1752,8 @@ Exit_Here:
                         If DoProto Then WriteLOG("GoOnline/objExp is nothing...", False, 0)
                     End If
                     If blnRet Then
-                        strDate = Now.AddSeconds(5)
-                        Do While objNs.Offline And Now < strDate
+                        datTimeout = Now.AddSeconds(5)
+                        Do While objNs.Offline And Now < datTimeout
                             Threading.Thread.Sleep(10)
                             DoEvents()
                         Loop

@@ -321,7 +321,7 @@ Public Class ucFFAss
     Private Sub clYearFromTo_SelectionChanged(sender As Object, e As System.Windows.Controls.SelectionChangedEventArgs) Handles clYearFrom.SelectionChanged, clYearTo.SelectionChanged
 
         ' The new year is taken from the event args rather than from the combo's Text.
-        Dim StartYear As String = e.AddedItems(0).ToString
+        Dim SelectedYear As String = e.AddedItems(0).ToString
 
         ' Setting Text in Initialized raises this handler. The guard keeps startup from writing
         ' those values back.
@@ -335,24 +335,24 @@ Public Class ucFFAss
         ' Both years are kept in order by moving the other combo. Picking From 2030 while To is
         ' 2025 sets To to 2030.
         If sender Is clYearFrom Then
-            If CInt(StartYear) < 1980 Then
+            If CInt(SelectedYear) < 1980 Then
                 clYearFrom.Text = "1980"
             End If
-            If CInt(clYearTo.Text) < CInt(StartYear) Then
-                clYearTo.Text = StartYear
+            If CInt(clYearTo.Text) < CInt(SelectedYear) Then
+                clYearTo.Text = SelectedYear
             End If
 
             CheckFerienJahre()
 
             ' The selected value is saved here, not the combo Text after the adjustments above.
-            SaveSetting("DranoNia", "OlFeiertage", "JahrVon", StartYear)
+            SaveSetting("DranoNia", "OlFeiertage", "JahrVon", SelectedYear)
         Else
-            If CInt(StartYear) > 2099 Then clYearTo.Text = "2099"
-            If CInt(clYearFrom.Text) > CInt(StartYear) Then clYearFrom.Text = StartYear
+            If CInt(SelectedYear) > 2099 Then clYearTo.Text = "2099"
+            If CInt(clYearFrom.Text) > CInt(SelectedYear) Then clYearFrom.Text = SelectedYear
 
             CheckFerienJahre()
 
-            SaveSetting("DranoNia", "OlFeiertage", "JahrBis", StartYear)
+            SaveSetting("DranoNia", "OlFeiertage", "JahrBis", SelectedYear)
 
         End If
 

@@ -53,9 +53,9 @@ Public Class ucSelectCountryAndState
     Public Sub InitControls()
         Dim strImg As String = ""
         Dim ourImg As BitmapImage = Nothing
-        Dim CurrBLKTName As String = ""
-        Dim CurrBLKT As String = ""
-        Dim strProjSuche As String = ""
+        Dim strBLKTName As String = ""
+        Dim strDefaultBLKT As String = ""
+        Dim strInclFTsKey As String = ""
         Dim strInclFTs As String = ""
 
         Try
@@ -110,20 +110,20 @@ Public Class ucSelectCountryAndState
             Call InitBLKTContextMenu(workCountry)
             ' The state of the first loaded entry is only the fallback when no state is saved for
             ' this country.
-            CurrBLKT = arrFerien(1).Bundesland
+            strDefaultBLKT = arrFerien(1).Bundesland
             If Mode = "HLD" Then
                 ' The key includes the country, for example "DEFerien/BLKT", so each country keeps
                 ' its own state. The setting stores the state name, not its code.
-                CurrBLKTName = CStr(GetSetting("DranoNia", "OlFeiertage", CurrCountryFerien & "Ferien/BLKT", CurrBLKT))
+                strBLKTName = CStr(GetSetting("DranoNia", "OlFeiertage", CurrCountryFerien & "Ferien/BLKT", strDefaultBLKT))
                 strImg = CurrCountryFerien & "_"
             Else
-                CurrBLKTName = CStr(GetSetting("DranoNia", "OlFeiertage", CurrCountryFeiertage & "Feiertage/BLKT", CurrBLKT))
+                strBLKTName = CStr(GetSetting("DranoNia", "OlFeiertage", CurrCountryFeiertage & "Feiertage/BLKT", strDefaultBLKT))
                 strImg = CurrCountryFeiertage & "_"
             End If
-            lblCurrState.Content = CurrBLKTName
+            lblCurrState.Content = strBLKTName
             ' Icon names are the country code, "_" and the state code, for example "AT_" plus the
             ' code that BLKTKuerzel returns.
-            strImg += BLKTKuerzel(workCountry, CurrBLKTName)
+            strImg += BLKTKuerzel(workCountry, strBLKTName)
 
             ' Bild zu diesem BLKT-Namen ermitteln'
             ourImg = GetImageFromResources(strImg)
@@ -132,22 +132,22 @@ Public Class ucSelectCountryAndState
             If Mode = "HLD" Then
                 ' Going from name to code and back to name makes the global name match what
                 ' BLKTName returns.
-                CurrBLKTFerien = BLKTKuerzel(workCountry, CurrBLKTName)
+                CurrBLKTFerien = BLKTKuerzel(workCountry, strBLKTName)
                 CurrBLKTNameFerien = BLKTName(workCountry, CurrBLKTFerien)
             Else
-                CurrBLKTFeiertage = BLKTKuerzel(workCountry, CurrBLKTName)
+                CurrBLKTFeiertage = BLKTKuerzel(workCountry, strBLKTName)
                 CurrBLKTNameFeiertage = BLKTName(workCountry, CurrBLKTFeiertage)
             End If
 
             If Mode = "RLD" Then
-                strProjSuche = CurrCountryFeiertage & "/InclFTs"
-                strInclFTs = CStr(GetSetting("DranoNia", "OlFeiertage", strProjSuche, ""))
+                strInclFTsKey = CurrCountryFeiertage & "/InclFTs"
+                strInclFTs = CStr(GetSetting("DranoNia", "OlFeiertage", strInclFTsKey, ""))
                 ' The included-holidays list is stored once per country, not per state. It is
                 ' built only when empty, and cmsBLKT_Click deletes it so the next call rebuilds
                 ' it.
                 If strInclFTs = "" Then
                     strInclFTs = GetInclFTs(CurrBLKTFeiertage)
-                    SaveSetting("DranoNia", "OlFeiertage", strProjSuche, strInclFTs)
+                    SaveSetting("DranoNia", "OlFeiertage", strInclFTsKey, strInclFTs)
                 End If
             End If
 
@@ -340,7 +340,7 @@ Public Class ucSelectCountryAndState
     End Sub
 
     Private Sub cmsBLKT_Click(sender As Object, e As RoutedEventArgs)
-        Dim strProjSuche As String = ""
+        Dim strInclFTsKey As String = ""
         Dim strBLKT As String = CStr(sender.Tag)
         Dim strBLKTName As String = CStr(sender.Header)
         Dim newBLKTName As String = ""
@@ -360,8 +360,8 @@ Public Class ucSelectCountryAndState
         End If
 
         If Mode = "RLD" Then
-            strProjSuche = CurrCountryFeiertage & "/InclFTs"
-            DeleteSetting("DranoNia", "OlFeiertage", strProjSuche)
+            strInclFTsKey = CurrCountryFeiertage & "/InclFTs"
+            DeleteSetting("DranoNia", "OlFeiertage", strInclFTsKey)
         End If
 
         Call InitControls()
