@@ -138,8 +138,6 @@ Public Class ucCommonOptions
                 lstItems.Add(objItem)
                 SaveSetting(txtApp, txtSect, "LangCode", LangCode)
                 clLanguage.IsEnabled = False
-            Else
-                clLanguage.ItemsSource = lstItems
             End If
             clLanguage.ItemsSource = lstItems
             clLanguage.SelectedIndex = iIdx
@@ -152,7 +150,7 @@ Public Class ucCommonOptions
             End If
             CurrLang = CInt(strVal)
 
-            ' The stand-in German entry keeps the combo disabled.
+            ' The fallback German entry keeps the combo disabled.
             lblLanguageTXT.IsEnabled = IsMultiLanguage : clLanguage.IsEnabled = IsMultiLanguage And clLanguage.IsEnabled
 
             strVal = GetSetting(txtApp, txtSect, "DoProto", "0")
@@ -186,11 +184,10 @@ Public Class ucCommonOptions
         ' a language change.
         If Startup Or Not IsMultiLanguage Then Exit Sub
         Dim strCurrent As String = clLanguage.SelectedItem.Tag
-        Dim strCaption As String = strCurrent
         ' Any tag starting with "de" maps to 0 and every other culture to 1, e.g. "en-US" gives 1.
         Dim iLang = CInt(IIf(strCurrent.ToLower.StartsWith("de"), 0, 1))
 
-        RaiseEvent ucCO_LanguageChanged(iLang, strCaption)
+        RaiseEvent ucCO_LanguageChanged(iLang, strCurrent)
     End Sub
     Private Sub cbDoProto_Checked(sender As Object, e As System.Windows.RoutedEventArgs) Handles cbDoProto.Checked, cbDoProto.Unchecked
         If Startup Then Exit Sub

@@ -132,7 +132,6 @@ Public Class frmFerienUebersicht
         Dim k As Integer
         Dim iDay As Integer
         Dim iMonth As Integer
-        Dim BL As String
         Dim strBLKT As String
         Dim strTermine As String
         Dim strLastFerien As String
@@ -261,7 +260,6 @@ Public Class frmFerienUebersicht
                 arrFerien(i).Done = True
 
                 strFerienName = fiFerien.Bezeichnung
-                BL = fiFerien.Bundesland
                 strTermine = fiFerien.Termine
 
                 ' Termine is a comma-separated list whose elements are either a single date or

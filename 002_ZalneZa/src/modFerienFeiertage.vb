@@ -388,8 +388,6 @@ Public Module modFerienFeiertage
 
         If intYear = 0 Then Exit Sub
 
-        On Error Resume Next
-
         If DoProto Then WriteLOG("Load RLDs for " & intYear.ToString & ", CurrYear=" & CurrYear.ToString & "...", False, 0)
 
         ' arrFeiertage is 1-based; element 0 stays empty and cntFeiertage is the highest used
@@ -467,7 +465,6 @@ Public Module modFerienFeiertage
     ''' skipped.
     ''' </summary>
     Public Sub FerienLaden(ByVal strLand As String)
-        Dim intCount As Integer
         Dim intLine As Integer
         Dim intTerm As Integer
         Dim aktZeile As String
@@ -583,7 +580,6 @@ Public Module modFerienFeiertage
                     .Termine = Left(.Termine, Len(.Termine) - 1)
                 End While
             End With
-            intCount = intCount + 1
         Next intLine
     End Sub
 

@@ -72,9 +72,7 @@ Module modOutlokSubs
     ''' </summary>
     Public Function GetXHeader(ByRef mailItem As Outlook.MailItem, xhdrName As String) As String
 
-        Dim strReturn As String = String.Empty
         Dim objReturn As Object
-        Dim xHeaders As New List(Of String)
 
         Try
             objReturn = mailItem.PropertyAccessor.GetProperty("http://schemas.microsoft.com/mapi/string/{00020386-0000-0000-C000-000000000046}/" + xhdrName)
@@ -630,11 +628,7 @@ Module modOutlokSubs
             If DoSounds Then Beep()
             MsgBox(IIf(CurrLang = SprachCode.Deutsch, "Automatische Nummerierung konnte keine freie Nummer finden...", "Automatic numbering wasn't able to find an unused number..."), MsgBoxStyle.Exclamation, txtTitel)
         Else
-            If intMaxTMsg = 0 Then
-                intMaxTMsg += 1
-            Else
-                intMaxTMsg += 1
-            End If
+            intMaxTMsg += 1
             strTMsgText = strSubj & " -" & Format(intMaxTMsg, "000000")
             GetNextNumberSubj = strTMsgText
         End If
@@ -1364,7 +1358,7 @@ Exit_Here:
                     cnt = gobjRDO.GetMessageFromID(strEntryID, strParentStoreID)
                 End If
 
-                FindContact = If(cnt IsNot Nothing, True, False)
+                FindContact = cnt IsNot Nothing
 
             End If
 

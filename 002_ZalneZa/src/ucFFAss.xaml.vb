@@ -161,7 +161,7 @@ Public Class ucFFAss
     Private Sub regMain_SelectionChanged(sender As Object, e As System.Windows.Controls.SelectionChangedEventArgs) Handles regMain.SelectionChanged
 
         ' Index 1 is the options page. Hidden keeps the button's space in the bottom panel.
-        btnOk.Visibility = CByte(IIf(regMain.SelectedIndex = 1, Visibility.Hidden, Visibility.Visible))
+        btnOk.Visibility = IIf(regMain.SelectedIndex = 1, Visibility.Hidden, Visibility.Visible)
 
     End Sub
 

@@ -159,7 +159,7 @@ Public Class ucSelectCategories
             For Each objItem In lstCategories
                 If objItem.Selected Then
                     ' CatText keeps its leading space. With " A" and " B" checked, the value
-                    ' is " A; B;". The reader still finds "A;" in it once ";" is appended.
+                    ' is " A; B;"; the readers trim each name.
                     strValue = strValue & objItem.CatText & ";"
                 End If
             Next
